@@ -10,6 +10,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class indent_indentprint_aspx
         Inherits Global.IndentPrint
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Shared fields are filled once per application domain and then reused by every request's
