@@ -88,7 +88,7 @@ Partial Class IndentPrint
                         LoadStoreReturn(Request("Code").ToString())
                     End If
                 Case "StoreReq"
-                    If Request("Code").ToString.Length > 0 & Request("Type").ToString.Length Then
+                    If Request("Code").ToString.Length > 0 And Request("Type").ToString.Length Then
                         LoadRequesition(Request("Code").ToString(), Request("Type").ToString())
                     End If
                 Case "StockConsump"

@@ -1,4 +1,16 @@
 -- The data the tests print, and the README's example. Every run starts from it.
-TRUNCATE hospital;
+TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, store_req, store_req_item CASCADE;
 INSERT INTO hospital (HospitalName, HospitalAddress1, HospitalAddress2, HospitalPhone, HospitalEmail, HospitalDecimal, HospitalInventoryDecimal)
 VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@example.org', 2, 3);
+INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
+INSERT INTO outlet VALUES ('O1', 'MAIN PHARMACY', 'H1'), ('O2', 'WARD PHARMACY', 'H1'), ('O3', 'CASUALTY', 'H2');
+INSERT INTO store VALUES ('S1', 'CENTRAL STORE');
+INSERT INTO med_category VALUES ('C1', 'Tablets', 'Y'), ('C2', 'Surgical Items', 'N');
+INSERT INTO unit VALUES ('U1', 'STRIP'), ('U2', 'NOS');
+INSERT INTO item VALUES ('I1', 'PARA500', 'Paracetamol 500mg', 'C1', 'U1'), ('I2', 'AMOX250', 'Amoxicillin 250mg', 'C1', 'U1'),
+    ('I3', 'GAUZE', 'Gauze Roll', 'C2', 'U2');
+
+INSERT INTO store_req VALUES ('1', 'REQ/001', '2026-11-02 10:15', 'O1', 'S', 'S1', NULL, 'anna', 'H', 'P'),
+    ('12', 'REQ/012', '2026-11-03 09:00', 'O1', 'P', NULL, 'O2', 'ben', 'L', 'B');
+INSERT INTO store_req_item (SRM_SLNO, IT_CODE, SRN_UOMQTY, SRN_ITEMQTY, SRN_AQTY, SRN_QOH, SRN_REMARK) VALUES
+    ('1', 'I1', 10, 10, 4, 8, 'urgent'), ('1', 'I2', 5, 5, 0, 5, NULL), ('12', 'I1', 3, 3, 1, 3, NULL), ('12', 'I3', 20, 15, 2, 15, NULL);

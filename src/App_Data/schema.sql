@@ -12,3 +12,61 @@ CREATE TABLE IF NOT EXISTS hospital (
     HospitalDecimal int NOT NULL DEFAULT 2,
     HospitalInventoryDecimal int NOT NULL DEFAULT 2
 );
+
+-- Clinics, their outlets (pharmacies and departments) and the main stores.
+CREATE TABLE IF NOT EXISTS multi_hospital (
+    MH_CODE varchar(10) PRIMARY KEY,
+    MHC_DESC varchar(100) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS outlet (
+    OUC_CODE varchar(10) PRIMARY KEY,
+    OUC_DESC varchar(100) NOT NULL,
+    MH_CODE varchar(10) REFERENCES multi_hospital
+);
+CREATE TABLE IF NOT EXISTS store (
+    ST_CODE varchar(10) PRIMARY KEY,
+    ST_DESC varchar(100) NOT NULL
+);
+
+-- Items, their categories (MCC_BATCHRQD N: no batch is kept) and units.
+CREATE TABLE IF NOT EXISTS med_category (
+    MCC_CODE varchar(10) PRIMARY KEY,
+    MCC_DESC varchar(100) NOT NULL,
+    MCC_BATCHRQD char(1) NOT NULL DEFAULT 'Y'
+);
+CREATE TABLE IF NOT EXISTS unit (
+    UNC_CODE varchar(10) PRIMARY KEY,
+    UNC_ALIAS varchar(20) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS item (
+    IT_CODE varchar(20) PRIMARY KEY,
+    ITC_ALIAS varchar(30) NOT NULL,
+    ITC_DESC varchar(200) NOT NULL,
+    MCC_CODE varchar(10) NOT NULL REFERENCES med_category,
+    UNC_CODE varchar(10) REFERENCES unit
+);
+
+-- Requisitions of an outlet to a store (SRM_REQTO S, ST_CODE) or to a pharmacy (P, SRM_TOOUTLET).
+-- SRM_PRIORITY H high, else low; SRM_TYPE P specific, S stock, B based on sales.
+CREATE TABLE IF NOT EXISTS store_req (
+    SRM_SLNO varchar(20) PRIMARY KEY,
+    SRM_NO varchar(20) NOT NULL,
+    SRM_DATE timestamp NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    SRM_REQTO char(1) NOT NULL,
+    ST_CODE varchar(10) REFERENCES store,
+    SRM_TOOUTLET varchar(10) REFERENCES outlet,
+    SRM_USER varchar(50),
+    SRM_PRIORITY char(1),
+    SRM_TYPE char(1)
+);
+CREATE TABLE IF NOT EXISTS store_req_item (
+    SRN_SLNO serial PRIMARY KEY,
+    SRM_SLNO varchar(20) NOT NULL REFERENCES store_req,
+    IT_CODE varchar(20) NOT NULL REFERENCES item,
+    SRN_UOMQTY numeric(12, 3),
+    SRN_ITEMQTY numeric(12, 3),
+    SRN_AQTY numeric(12, 3),
+    SRN_QOH numeric(12, 3),
+    SRN_REMARK varchar(200)
+);
