@@ -1,5 +1,5 @@
 -- The data the tests print, and the README's example. Every run starts from it.
-TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, store_req, store_req_item CASCADE;
+TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, item_stock, store_req, store_req_item, store_return, store_return_item CASCADE;
 INSERT INTO hospital (HospitalName, HospitalAddress1, HospitalAddress2, HospitalPhone, HospitalEmail, HospitalDecimal, HospitalInventoryDecimal)
 VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@example.org', 2, 3);
 INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
@@ -14,3 +14,8 @@ INSERT INTO store_req VALUES ('1', 'REQ/001', '2026-11-02 10:15', 'O1', 'S', 'S1
     ('12', 'REQ/012', '2026-11-03 09:00', 'O1', 'P', NULL, 'O2', 'ben', 'L', 'B');
 INSERT INTO store_req_item (SRM_SLNO, IT_CODE, SRN_UOMQTY, SRN_ITEMQTY, SRN_AQTY, SRN_QOH, SRN_REMARK) VALUES
     ('1', 'I1', 10, 10, 4, 8, 'urgent'), ('1', 'I2', 5, 5, 0, 5, NULL), ('12', 'I1', 3, 3, 1, 3, NULL), ('12', 'I3', 20, 15, 2, 15, NULL);
+INSERT INTO item_stock VALUES (1, 'O1', 'I1', 'B101', '2027-06-30', 100, 5, 1.2, 2), (2, 'O1', 'I2', 'A22', '2027-03-31', 40, 0, 3.5, 5),
+    (3, 'O1', 'I3', 'G1', '2028-01-31', 25, 0, 10, 15), (4, 'O2', 'I1', 'B102', '2027-08-31', 30, 2, 1.25, 2), (5, 'O2', 'I2', 'A20', '2026-12-31', 0, 0, 3.4, 5);
+
+INSERT INTO store_return VALUES ('7', 'RET/007', '2026-11-05 16:40', 'O1', 'S1', 'ben', 'Near expiry');
+INSERT INTO store_return_item (SMC_SLNO, ITN_SLNO, SDN_QTY, SDN_AMOUNT) VALUES ('7', 1, 10, 2), ('7', 2, 4, 5);

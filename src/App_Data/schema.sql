@@ -70,3 +70,34 @@ CREATE TABLE IF NOT EXISTS store_req_item (
     SRN_QOH numeric(12, 3),
     SRN_REMARK varchar(200)
 );
+
+-- The stock of an outlet: a row a batch of an item, quantity and loose units, purchase rate and MRP.
+CREATE TABLE IF NOT EXISTS item_stock (
+    ITN_SLNO serial PRIMARY KEY,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    IT_CODE varchar(20) NOT NULL REFERENCES item,
+    ITC_BATCHNO varchar(30),
+    ITD_EXPDATE date,
+    ITN_QTY numeric(12, 3) NOT NULL DEFAULT 0,
+    ITN_LOOSE numeric(12, 3) NOT NULL DEFAULT 0,
+    ITN_PRATE numeric(12, 3),
+    ITN_MRP numeric(12, 3)
+);
+
+-- Returns of an outlet's stock batches to a store.
+CREATE TABLE IF NOT EXISTS store_return (
+    SMC_SLNO varchar(20) PRIMARY KEY,
+    SMC_NO varchar(20) NOT NULL,
+    SMC_DATE timestamp NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    ST_CODE varchar(10) NOT NULL REFERENCES store,
+    SMC_USER varchar(50),
+    SMC_ENTREMARKS varchar(200)
+);
+CREATE TABLE IF NOT EXISTS store_return_item (
+    SDN_SLNO serial PRIMARY KEY,
+    SMC_SLNO varchar(20) NOT NULL REFERENCES store_return,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    SDN_QTY numeric(12, 3),
+    SDN_AMOUNT numeric(12, 3)
+);
