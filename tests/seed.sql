@@ -1,5 +1,6 @@
 -- The data the tests print, and the README's example. Every run starts from it.
-TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, item_stock, store_req, store_req_item, store_return, store_return_item CASCADE;
+TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, item_stock, store_req, store_req_item, store_return, store_return_item,
+    patient, consumption, consumption_item, damage, damage_item, stock_adj, stock_adj_item CASCADE;
 INSERT INTO hospital (HospitalName, HospitalAddress1, HospitalAddress2, HospitalPhone, HospitalEmail, HospitalDecimal, HospitalInventoryDecimal)
 VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@example.org', 2, 3);
 INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
@@ -19,3 +20,12 @@ INSERT INTO item_stock VALUES (1, 'O1', 'I1', 'B101', '2027-06-30', 100, 5, 1.2,
 
 INSERT INTO store_return VALUES ('7', 'RET/007', '2026-11-05 16:40', 'O1', 'S1', 'ben', 'Near expiry');
 INSERT INTO store_return_item (SMC_SLNO, ITN_SLNO, SDN_QTY, SDN_AMOUNT) VALUES ('7', 1, 10, 2), ('7', 2, 4, 5);
+
+INSERT INTO patient VALUES ('P100', 'Mary Thomas');
+INSERT INTO consumption VALUES ('21', 'CON/021', '2026-11-10', 'O1', NULL), ('22', 'CON/022', '2026-11-11', 'O1', 'P100');
+INSERT INTO consumption_item (DEC_SLNO, ITN_SLNO, DED_QOH, DED_QTY, DED_LOOSE, DED_REMARKS) VALUES
+    ('21', 1, 100, 2, 1, 'ward use'), ('21', 3, 25, 1, 0, NULL), ('22', 2, 40, 1, 0, NULL), ('22', 1, 98, 0, 4, NULL);
+INSERT INTO damage VALUES ('31', 'DMG/031', '2026-11-12', 'O1');
+INSERT INTO damage_item (DM_SLNO, ITN_SLNO, DMD_PURTYPE, DMD_QOH, DMD_QTY, DMD_AMOUNT) VALUES ('31', 1, 'Purchase', 100, 3, 6), ('31', 2, 'Free', 40, 2, 10);
+INSERT INTO stock_adj VALUES ('41', '2026-11-14', 'O1');
+INSERT INTO stock_adj_item (STD_SLNO, ITN_SLNO, STD_QTY, STD_LOOSE, STD_ADTYPE) VALUES ('41', 1, 5, 0, 'Excess'), ('41', 2, 2, 1, 'Short');

@@ -101,3 +101,57 @@ CREATE TABLE IF NOT EXISTS store_return_item (
     SDN_QTY numeric(12, 3),
     SDN_AMOUNT numeric(12, 3)
 );
+
+-- Stock consumed by an outlet, for a patient (PT_NO) or for the outlet's own use.
+CREATE TABLE IF NOT EXISTS patient (
+    PT_NO varchar(20) PRIMARY KEY,
+    PTC_PTNAME varchar(100) NOT NULL
+);
+CREATE TABLE IF NOT EXISTS consumption (
+    DEC_SLNO varchar(20) PRIMARY KEY,
+    DEC_NO varchar(20) NOT NULL,
+    DED_DATE date NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    PT_NO varchar(20) REFERENCES patient
+);
+CREATE TABLE IF NOT EXISTS consumption_item (
+    DED_SLNO serial PRIMARY KEY,
+    DEC_SLNO varchar(20) NOT NULL REFERENCES consumption,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    DED_QOH numeric(12, 3),
+    DED_QTY numeric(12, 3),
+    DED_LOOSE numeric(12, 3),
+    DED_REMARKS varchar(200)
+);
+
+-- Damaged stock written off by an outlet.
+CREATE TABLE IF NOT EXISTS damage (
+    DM_SLNO varchar(20) PRIMARY KEY,
+    DM_NO varchar(20) NOT NULL,
+    DMD_DATE date NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet
+);
+CREATE TABLE IF NOT EXISTS damage_item (
+    DMD_SLNO serial PRIMARY KEY,
+    DM_SLNO varchar(20) NOT NULL REFERENCES damage,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    DMD_PURTYPE varchar(20),
+    DMD_QOH numeric(12, 3),
+    DMD_QTY numeric(12, 3),
+    DMD_AMOUNT numeric(12, 3)
+);
+
+-- Stock adjustments of an outlet: each batch found in excess or short.
+CREATE TABLE IF NOT EXISTS stock_adj (
+    STD_SLNO varchar(20) PRIMARY KEY,
+    STD_DATE date NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet
+);
+CREATE TABLE IF NOT EXISTS stock_adj_item (
+    SAD_SLNO serial PRIMARY KEY,
+    STD_SLNO varchar(20) NOT NULL REFERENCES stock_adj,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    STD_QTY numeric(12, 3),
+    STD_LOOSE numeric(12, 3),
+    STD_ADTYPE varchar(10)
+);
