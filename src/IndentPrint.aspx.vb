@@ -1365,7 +1365,7 @@ Partial Class IndentPrint
         If addScriptTag Then
             Script = "$(document).ready(function() {   " + Script + "});"
         End If
-        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
+        ClientScript.RegisterClientScriptBlock(Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
     End Sub
 
     Private Sub IT_GetTransaction(ByVal OuCode As String, ByVal ActualRateParam As String, ByVal Type As String, ByVal FDate As String, ByVal TDate As String, ByVal ItCode As String, ByVal ItAlias As String, ByVal ItDesc As String)

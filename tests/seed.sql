@@ -1,6 +1,6 @@
 -- The data the tests print, and the README's example. Every run starts from it.
 TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, item_stock, store_req, store_req_item, store_return, store_return_item,
-    patient, consumption, consumption_item, damage, damage_item, stock_adj, stock_adj_item CASCADE;
+    patient, consumption, consumption_item, damage, damage_item, stock_adj, stock_adj_item, dept_issue, dept_issue_item CASCADE;
 INSERT INTO hospital (HospitalName, HospitalAddress1, HospitalAddress2, HospitalPhone, HospitalEmail, HospitalDecimal, HospitalInventoryDecimal)
 VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@example.org', 2, 3);
 INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
@@ -29,3 +29,6 @@ INSERT INTO damage VALUES ('31', 'DMG/031', '2026-11-12', 'O1');
 INSERT INTO damage_item (DM_SLNO, ITN_SLNO, DMD_PURTYPE, DMD_QOH, DMD_QTY, DMD_AMOUNT) VALUES ('31', 1, 'Purchase', 100, 3, 6), ('31', 2, 'Free', 40, 2, 10);
 INSERT INTO stock_adj VALUES ('41', '2026-11-14', 'O1');
 INSERT INTO stock_adj_item (STD_SLNO, ITN_SLNO, STD_QTY, STD_LOOSE, STD_ADTYPE) VALUES ('41', 1, 5, 0, 'Excess'), ('41', 2, 2, 1, 'Short');
+
+INSERT INTO dept_issue VALUES ('51', 'ISS/051', '2026-11-20 11:30', 'O1', 'O3');
+INSERT INTO dept_issue_item (IM_SLNO, ITN_SLNO, IMD_QTY, IMD_LOOSE) VALUES ('51', 1, 4, 1), ('51', 3, 2, 0);

@@ -155,3 +155,19 @@ CREATE TABLE IF NOT EXISTS stock_adj_item (
     STD_LOOSE numeric(12, 3),
     STD_ADTYPE varchar(10)
 );
+
+-- Issues of an outlet's stock batches to the outlet of a department.
+CREATE TABLE IF NOT EXISTS dept_issue (
+    IM_SLNO varchar(20) PRIMARY KEY,
+    IM_NO varchar(20) NOT NULL,
+    IMD_DATE timestamp NOT NULL,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    IM_TOOUTLET varchar(10) NOT NULL REFERENCES outlet
+);
+CREATE TABLE IF NOT EXISTS dept_issue_item (
+    IMD_SLNO serial PRIMARY KEY,
+    IM_SLNO varchar(20) NOT NULL REFERENCES dept_issue,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    IMD_QTY numeric(12, 3),
+    IMD_LOOSE numeric(12, 3)
+);
