@@ -1,6 +1,8 @@
 ''' <summary>Requests to the site that start.sh serves (SITE_URL, else http://127.0.0.1:8080), as a browser makes them.</summary>
 Public Module Site
     Public ReadOnly Root As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8080")
+    ''' <summary>The site's folder (src/), where the prints read ReportFolder/ and write Errorlog/.</summary>
+    Public ReadOnly SiteRoot As String = Environment.GetEnvironmentVariable("SITE_ROOT")
 
     ''' <summary>A client signed in through the sign-in stand-in, as the user of outlet O1 of clinic H1.</summary>
     Public Function SignedIn() As HttpClient

@@ -3,4 +3,4 @@
 set -e
 cd "$(dirname "$0")"
 PGPASSWORD=indent psql -q -h localhost -U indent -d indent -v ON_ERROR_STOP=1 -f seed.sql
-dotnet test App.Tests.vbproj
+SITE_ROOT=$(cd ../src && pwd) dotnet test App.Tests.vbproj

@@ -1,6 +1,6 @@
 -- The data the tests print, and the README's example. Every run starts from it.
 TRUNCATE hospital, multi_hospital, outlet, store, med_category, unit, item, item_stock, store_req, store_req_item, store_return, store_return_item,
-    patient, consumption, consumption_item, damage, damage_item, stock_adj, stock_adj_item, dept_issue, dept_issue_item CASCADE;
+    patient, consumption, consumption_item, damage, damage_item, stock_adj, stock_adj_item, dept_issue, dept_issue_item, item_transaction CASCADE;
 INSERT INTO hospital (HospitalName, HospitalAddress1, HospitalAddress2, HospitalPhone, HospitalEmail, HospitalDecimal, HospitalInventoryDecimal)
 VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@example.org', 2, 3);
 INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
@@ -32,3 +32,10 @@ INSERT INTO stock_adj_item (STD_SLNO, ITN_SLNO, STD_QTY, STD_LOOSE, STD_ADTYPE) 
 
 INSERT INTO dept_issue VALUES ('51', 'ISS/051', '2026-11-20 11:30', 'O1', 'O3');
 INSERT INTO dept_issue_item (IM_SLNO, ITN_SLNO, IMD_QTY, IMD_LOOSE) VALUES ('51', 1, 4, 1), ('51', 3, 2, 0);
+
+INSERT INTO item_transaction (OUC_CODE, ITN_SLNO, ITR_TRANSACTION, ITR_TYPE, ITR_DOCNO, ITR_DOCDATE, ITR_QTY, ITR_LOOSE, ITR_REMARKS) VALUES
+    ('O1', 2, 'Receipt', 'STORE RECEIPT', 'REC/001', '2026-11-01 09:00', 40, 0, NULL),
+    ('O1', 1, 'Issue', 'DEPARTMENT ISSUE', 'ISS/051', '2026-11-20 11:30', 4, 1, 'to casualty'),
+    ('O1', 1, 'Issue', 'STOCK CONSUMPTION', 'CON/021', '2026-11-10 15:00', 2, 1, NULL),
+    ('O2', 4, 'Receipt', 'STORE RECEIPT', 'REC/002', '2026-11-02 10:00', 30, 2, NULL),
+    ('O1', 1, 'Receipt', 'STORE RECEIPT', 'REC/000', '2026-10-01 10:00', 100, 0, NULL);

@@ -171,3 +171,18 @@ CREATE TABLE IF NOT EXISTS dept_issue_item (
     IMD_QTY numeric(12, 3),
     IMD_LOOSE numeric(12, 3)
 );
+
+-- Every movement of an outlet's stock batches: the transaction it belongs to (ITR_TRANSACTION),
+-- its kind (ITR_TYPE) and document.
+CREATE TABLE IF NOT EXISTS item_transaction (
+    ITR_SLNO serial PRIMARY KEY,
+    OUC_CODE varchar(10) NOT NULL REFERENCES outlet,
+    ITN_SLNO int NOT NULL REFERENCES item_stock,
+    ITR_TRANSACTION varchar(30) NOT NULL,
+    ITR_TYPE varchar(50),
+    ITR_DOCNO varchar(20),
+    ITR_DOCDATE timestamp NOT NULL,
+    ITR_QTY numeric(12, 3),
+    ITR_LOOSE numeric(12, 3),
+    ITR_REMARKS varchar(200)
+);
