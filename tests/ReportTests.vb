@@ -8,10 +8,8 @@ Public Class ReportTests
     <Fact>
     Public Sub StockReportOfAllItemsWithRatesForRights()
         Dim Text As String = StockReport("TestAll", "All", "1")
-        For Each Expected In {"OF OUTLET : MAIN PHARMACY", "Paracetamol 500mg", "PARA500", "B101", "30/06/2027", "100.000", "Amoxicillin 250mg", "A22", "Gauze Roll",
-                              "Pur.", "MRP", "Amount", "1.20", "120.00", "3.50", "140.00"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "OF OUTLET : MAIN PHARMACY", "Paracetamol 500mg", "PARA500", "B101", "30/06/2027", "100.000", "Amoxicillin 250mg", "A22", "Gauze Roll",
+            "Pur.", "MRP", "Amount", "1.20", "120.00", "3.50", "140.00")
         ' The batches of the other outlets are left out.
         Assert.DoesNotContain("B102", Text)
     End Sub
@@ -38,10 +36,8 @@ Public Class ReportTests
     <Fact>
     Public Sub TransactionsAreGroupedByOutletAndTransaction()
         Dim Text As String = PdfText(Transactions & "&ActualRateParam=Y&ItCode=&Alias=&Item=", "TransactionPrint.pdf")
-        For Each Expected In {"INDENT TRANSACTION FROM 01/11/2026 TO 30/11/2026", "Outlet : MAIN PHARMACY", "Outlet : WARD PHARMACY", "Transaction : Issue", "Transaction : Receipt",
-                              "ISS/051", "20/11/2026", "PARA500", "casualty", "CON/021", "REC/001", "AMOX250", "REC/002", "B102", "1.20"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "INDENT TRANSACTION FROM 01/11/2026 TO 30/11/2026", "Outlet : MAIN PHARMACY", "Outlet : WARD PHARMACY", "Transaction : Issue", "Transaction : Receipt",
+            "ISS/051", "20/11/2026", "PARA500", "casualty", "CON/021", "REC/001", "AMOX250", "REC/002", "B102", "1.20")
         Assert.DoesNotContain("REC/000", Text)
         Assert.True(Text.IndexOf("Transaction : Issue") < Text.IndexOf("Transaction : Receipt") AndAlso Text.IndexOf("Transaction : Receipt") < Text.IndexOf("Outlet : WARD PHARMACY"))
     End Sub

@@ -22,6 +22,12 @@ Public Module Site
         Return Response.Content.ReadAsStringAsync().Result
     End Function
 
+    Public Sub ContainsAll(ByVal Text As String, ByVal ParamArray Expected() As String)
+        For Each Part In Expected
+            Assert.Contains(Part, Text)
+        Next
+    End Sub
+
     ''' <summary>The text of the PDF that a print downloads as FileName, read back by pdftotext.</summary>
     Public Function PdfText(ByVal Query As String, ByVal FileName As String) As String
         Dim Response = Print(Query)

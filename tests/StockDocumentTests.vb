@@ -2,34 +2,26 @@ Public Class StockDocumentTests
     <Fact>
     Public Sub StockConsumptionPrintsItsItems()
         Dim Text As String = PdfText("Page=StockConsump&Code=21&typeval=S", "ConsumptionPrint.pdf")
-        For Each Expected In {"STOCK CONSUMPTION", "CON/021", "10/11/2026", "Main Pharmacy", "Tablets", "Paracetamol 500mg", "B101", "100.00", "ward use", "Gauze Roll", "G1"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "STOCK CONSUMPTION", "CON/021", "10/11/2026", "Main Pharmacy", "Tablets", "Paracetamol 500mg", "B101", "100.00", "ward use", "Gauze Roll", "G1")
         Assert.DoesNotContain("Patient", Text)
     End Sub
 
     <Fact>
     Public Sub PatientConsumptionNamesThePatient()
         Dim Text As String = PdfText("Page=StockConsump&Code=22&typeval=P", "ConsumptionPrint.pdf")
-        For Each Expected In {"PATIENT CONSUMPTION", "CON/022", "Patient ID", "P100", "Patient Name", "Mary Thomas", "Amoxicillin 250mg", "Paracetamol 500mg"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "PATIENT CONSUMPTION", "CON/022", "Patient ID", "P100", "Patient Name", "Mary Thomas", "Amoxicillin 250mg", "Paracetamol 500mg")
     End Sub
 
     <Fact>
     Public Sub DamageEntryPrintsItsItems()
         Dim Text As String = PdfText("Page=DamageMedicine&Code=31", "DamageMedicinePrint.pdf")
-        For Each Expected In {"DAMAGE ENTRY", "DMG/031", "12/11/2026", "Main Pharmacy", "Lake Clinic", "Paracetamol 500mg", "Purchase", "30/06/2027", "B101", "6.00", "Amoxicillin 250mg", "Free", "A22", "10.00"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "DAMAGE ENTRY", "DMG/031", "12/11/2026", "Main Pharmacy", "Lake Clinic", "Paracetamol 500mg", "Purchase", "30/06/2027", "B101", "6.00", "Amoxicillin 250mg", "Free", "A22", "10.00")
     End Sub
 
     <Fact>
     Public Sub StockAdjustmentPrintsItsItems()
         Dim Text As String = PdfText("Page=StockAdj&Code=41", "StockAdjustmentPrint.pdf")
-        For Each Expected In {"STOCK ADJUSTMENT", "14/11/2026", "Anna", "Main Pharmacy", "Lake Clinic", "Paracetamol 500mg", "30/06/2027", "B101", "Excess", "Amoxicillin 250mg", "A22", "Short"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "STOCK ADJUSTMENT", "14/11/2026", "Anna", "Main Pharmacy", "Lake Clinic", "Paracetamol 500mg", "30/06/2027", "B101", "Excess", "Amoxicillin 250mg", "A22", "Short")
     End Sub
 
     <Theory>

@@ -2,10 +2,8 @@ Public Class StoreReturnTests
     <Fact>
     Public Sub StoreReturnPrintsItsItems()
         Dim Text As String = PdfText("Page=StoreReturn&Code=7", "RequisitionPrint.pdf")
-        For Each Expected In {"STORE RETURN", "RET/007", "05/11/2026", "Main Pharmacy", "Central Store", "Ben", "Near expiry",
-                              "Paracetamol 500mg", "B101", "30/06/2027", "2.000", "Amoxicillin 250mg", "A22", "5.000"}
-            Assert.Contains(Expected, Text)
-        Next
+        ContainsAll(Text, "STORE RETURN", "RET/007", "05/11/2026", "Main Pharmacy", "Central Store", "Ben", "Near expiry",
+            "Paracetamol 500mg", "B101", "30/06/2027", "2.000", "Amoxicillin 250mg", "A22", "5.000")
     End Sub
 
     <Fact>

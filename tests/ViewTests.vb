@@ -2,10 +2,8 @@ Public Class ViewTests
     <Fact>
     Public Sub DepartmentIssueShowsItsItemsInThePage()
         Dim Page As String = Html("Page=DeptIssue&Code=51")
-        For Each Expected In {"City Care Hospital", "Department Issue", "ISS/051", "20/11/2026", "Main Pharmacy", "Casualty", "Hill Clinic",
-                              "Paracetamol 500Mg", "B101", "30/06/2027", "4.00", "Gauze Roll", "2.00", "$('#imgbtnclose').hide();"}
-            Assert.Contains(Expected, Page)
-        Next
+        ContainsAll(Page, "City Care Hospital", "Department Issue", "ISS/051", "20/11/2026", "Main Pharmacy", "Casualty", "Hill Clinic",
+            "Paracetamol 500Mg", "B101", "30/06/2027", "4.00", "Gauze Roll", "2.00", "$('#imgbtnclose').hide();")
         ' The gauze's category keeps no batch: its batch and expiry stay empty.
         Assert.DoesNotContain(">G1<", Page)
         Assert.DoesNotContain("31/01/2028", Page)
@@ -24,9 +22,7 @@ Public Class ViewTests
     <Fact>
     Public Sub OnlineStockOfOneOutletHasItsHeading()
         Dim Page As String = StockView("O1")
-        For Each Expected In {"Outlet - MAIN PHARMACY", "Tablets", "Paracetamol 500mg", "PARA500", "100.000", "Amoxicillin 250mg", "Gauze Roll", "$('#divLoadMessage').show();", "$('#divLoadMessage').hide();"}
-            Assert.Contains(Expected, Page)
-        Next
+        ContainsAll(Page, "Outlet - MAIN PHARMACY", "Tablets", "Paracetamol 500mg", "PARA500", "100.000", "Amoxicillin 250mg", "Gauze Roll", "$('#divLoadMessage').show();", "$('#divLoadMessage').hide();")
         Assert.Single(Regex.Matches(Page, "Paracetamol 500mg"))
     End Sub
 
