@@ -13,6 +13,7 @@ Namespace Cylaza.Mediware.PdfGenerator
                 Dim Info As New ProcessStartInfo(ConfigurationManager.AppSettings("WkHtmlToPdf"), "-q " & If(Landscape, "-O Landscape ", "") & "- -") With {
                     .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True, .RedirectStandardError = True}
                 Dim Pdf As New MemoryStream
+                Dim Bytes As Byte()
                 Using Converter As Process = Process.Start(Info)
                     Dim Reading = Converter.StandardOutput.BaseStream.CopyToAsync(Pdf)
                     Dim Errors = Converter.StandardError.ReadToEndAsync()
@@ -25,7 +26,8 @@ Namespace Cylaza.Mediware.PdfGenerator
                         Return
                     End If
                     Reading.Wait()
-                    If Converter.ExitCode <> 0 OrElse Pdf.Length < 4 OrElse Encoding.ASCII.GetString(Pdf.ToArray(), 0, 4) <> "%PDF" Then
+                    Bytes = Pdf.ToArray()
+                    If Converter.ExitCode <> 0 OrElse Bytes.Length < 4 OrElse Encoding.ASCII.GetString(Bytes, 0, 4) <> "%PDF" Then
                         ErrorString = "wkhtmltopdf failed with exit code " & Converter.ExitCode & ": " & Errors.Result
                         Return
                     End If
@@ -34,7 +36,7 @@ Namespace Cylaza.Mediware.PdfGenerator
                 Response.Clear()
                 Response.ContentType = "application/pdf"
                 Response.AddHeader("Content-Disposition", If(OpenInline, "inline", "attachment") & "; filename=" & FileName)
-                Response.BinaryWrite(Pdf.ToArray())
+                Response.BinaryWrite(Bytes)
                 Response.Flush()
                 ' The page goes on to render; its HTML must not follow the PDF.
                 Response.SuppressContent = True
