@@ -7,7 +7,7 @@ Public Module Site
     ''' <summary>A client signed in through the sign-in stand-in, as the user of outlet O1 of clinic H1.</summary>
     Public Function SignedIn() As HttpClient
         Dim Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer, .AllowAutoRedirect = False})
-        Assert.Equal(HttpStatusCode.Found, Client.GetAsync(Root & "/Login.aspx?UserName=anna&HoCode=H1&OutletCode=O1&OutletName=MAIN%20PHARMACY&ReturnUrl=%2F").Result.StatusCode)
+        Assert.Equal(HttpStatusCode.Found, Client.GetAsync(Root & "/Login.aspx?UserName=anna&HoCode=H1&HoName=LAKE%20CLINIC&OutletCode=O1&OutletName=MAIN%20PHARMACY&ReturnUrl=%2F").Result.StatusCode)
         Return Client
     End Function
 

@@ -2,7 +2,7 @@ Public Class StockDocumentTests
     <Fact>
     Public Sub StockConsumptionPrintsItsItems()
         Dim Text As String = PdfText("Page=StockConsump&Code=21&typeval=S", "ConsumptionPrint.pdf")
-        ContainsAll(Text, "STOCK CONSUMPTION", "CON/021", "10/11/2026", "Main Pharmacy", "Tablets", "Paracetamol 500mg", "B101", "100.00", "ward use", "Gauze Roll", "G1")
+        ContainsAll(Text, "STOCK CONSUMPTION", "CON/021", "10/11/2026", "Main Pharmacy", "Lake Clinic", "Tablets", "Paracetamol 500mg", "B101", "100.00", "ward use", "Gauze Roll", "G1")
         Assert.DoesNotContain("Patient", Text)
     End Sub
 
