@@ -345,7 +345,7 @@ Partial Class IndentPrint
                         str.AppendLine("<td style='text-align:left' class='vsbRow1'></td>")
                     End If
 
-                    If (IsDBNull(_IndentDeptWiseIssueReturnDto.Rows(k3)("MCC_BATCHRQD")) = False And _IndentDeptWiseIssueReturnDto.Rows(k3)("MCC_BATCHRQD") = "N") Then
+                    If (IsDBNull(_IndentDeptWiseIssueReturnDto.Rows(k3)("MCC_BATCHRQD")) = False AndAlso _IndentDeptWiseIssueReturnDto.Rows(k3)("MCC_BATCHRQD") = "N") Then
                         If IsDBNull(_IndentDeptWiseIssueReturnDto.Rows(k3)("batch")) = False Then
                             str.AppendLine("<td style='text-align:left' class='vsbRow3'></td>")
                         Else

@@ -2,6 +2,7 @@ Public Class ViewTests
     <Fact>
     Public Sub DepartmentIssueShowsItsItemsInThePage()
         Dim Page As String = Html("Page=DeptIssue&Code=51")
+        ' The tablets' category leaves its batch flag unset: their batch and expiry are shown.
         ContainsAll(Page, "City Care Hospital", "Department Issue", "ISS/051", "20/11/2026", "Main Pharmacy", "Lake Clinic", "Casualty", "Hill Clinic",
             "Paracetamol 500Mg", "B101", "30/06/2027", "4.00", "Gauze Roll", "2.00", "$('#imgbtnclose').hide();")
         ' The gauze's category keeps no batch: its batch and expiry stay empty.

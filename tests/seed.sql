@@ -6,7 +6,7 @@ VALUES ('City Care Hospital', '12 Lake Road', 'Kochi', '0484 200 300', 'care@exa
 INSERT INTO multi_hospital VALUES ('H1', 'LAKE CLINIC'), ('H2', 'HILL CLINIC');
 INSERT INTO outlet VALUES ('O1', 'MAIN PHARMACY', 'H1'), ('O2', 'WARD PHARMACY', 'H1'), ('O3', 'CASUALTY', 'H2');
 INSERT INTO store VALUES ('S1', 'CENTRAL STORE');
-INSERT INTO med_category VALUES ('C1', 'Tablets', 'Y'), ('C2', 'Surgical Items', 'N');
+INSERT INTO med_category VALUES ('C1', 'Tablets', NULL), ('C2', 'Surgical Items', 'N');
 INSERT INTO unit VALUES ('U1', 'STRIP'), ('U2', 'NOS');
 INSERT INTO item VALUES ('I1', 'PARA500', 'Paracetamol 500mg', 'C1', 'U1'), ('I2', 'AMOX250', 'Amoxicillin 250mg', 'C1', 'U1'),
     ('I3', 'GAUZE', 'Gauze Roll', 'C2', 'U2');
