@@ -252,6 +252,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadStockAdj_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -517,6 +519,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadDamageMedicine_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -670,6 +674,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadStoreReturn_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -748,7 +754,7 @@ Partial Class IndentPrint
                 Else
                     tem = tem.Replace("[ReqNo]", "")
                 End If
-                Dim [cdate] As String = _IndentStoreconsumplistDto.Rows(0)("ded_date")
+                Dim [cdate] As String = _IndentStoreconsumplistDto.Rows(0)("ded_date").ToString()
                 If IsDBNull(_IndentStoreconsumplistDto.Rows(0)("ded_date")) = False Then
                     Dim FDate As Date
                     GenFn.ConvertToDate([cdate], FDate, "dd/MM/yyyy")
@@ -850,6 +856,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadstockConusmp_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -1052,6 +1060,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadRequesition_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -1221,6 +1231,8 @@ Partial Class IndentPrint
                         Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadStockReport_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
+                        Else
+                            fs = File.Open(fpath, FileMode.Append)
                         End If
                         Dim sw As StreamWriter = New StreamWriter(fs)
                         sw.Write(tem)
@@ -1437,11 +1449,11 @@ Partial Class IndentPrint
                     str.AppendLine("Outlet : " & Ouc & "</th></tr>")
                     oucblnk = False
                 End If
-                dtTrans = arrData.Select("OUC_DESC='" & Ouc & "' ").CopyToDataTable.DefaultView.ToTable(True, "TRANSACTION")
+                dtTrans = arrData.Select("OUC_DESC='" & Replace(Ouc, "'", "''") & "' ").CopyToDataTable.DefaultView.ToTable(True, "TRANSACTION")
                 For cnttr = 0 To dtTrans.Rows.Count - 1
                     transblnk = True
                     Dim Transaction = dtTrans.Rows(cnttr)("TRANSACTION")
-                    For Each row In arrData.Select("OUC_DESC='" & Ouc & "' AND TRANSACTION='" & Transaction & "' ")
+                    For Each row In arrData.Select("OUC_DESC='" & Replace(Ouc, "'", "''") & "' AND TRANSACTION='" & Replace(Transaction, "'", "''") & "' ")
                         If transblnk = True Then
                             cntrow = 0
                             str.AppendLine("<tr><th colspan='11' style='text-align: left;font-size: medium;border-top: 1px solid gray;' >")
@@ -1506,6 +1518,8 @@ Partial Class IndentPrint
                     Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "IT_GetTransaction_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                     If Not File.Exists(fpath) Then
                         fs = File.Create(fpath)
+                    Else
+                        fs = File.Open(fpath, FileMode.Append)
                     End If
                     Dim sw As StreamWriter = New StreamWriter(fs)
                     sw.Write(tem)
