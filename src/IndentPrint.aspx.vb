@@ -13,25 +13,16 @@ Imports System.Reflection
 Partial Class IndentPrint
     Inherits System.Web.UI.Page
 
-    Private sb As New StringBuilder()
     Dim InveDecimal As Integer
     Dim _IndentBLL As IndentBLL = New IndentBLL
 
     Private Function HospitalInformationIncReport(ByRef _FileData As String) As Boolean
-        Dim OpConsultDto As OpConsultDto
-        OpConsultDto = New OpConsultDto
-        Dim OpConsultBLL As OpConsultBLL
-        OpConsultBLL = New OpConsultBLL
         Dim _HospitalBLL As HospitalBLL
         Dim _HospitalDataTable As DataTable = New DataTable
         _HospitalBLL = New HospitalBLL
         _HospitalDataTable = _HospitalBLL.RetrieveAsDt
 
-        Dim PatientBLL As PatientBLL
-        PatientBLL = New PatientBLL
         Dim Address As String = ""
-        Dim stradd As String = ""
-        Dim _dt4 As DataTable = New DataTable
         _FileData = _FileData.Replace("[HospitalName]", CType(_HospitalDataTable.Rows(0)("HospitalName"), String))
         If IsDBNull(_HospitalDataTable.Rows(0)("HospitalAddress1")) = False Then
             Address = CType(_HospitalDataTable.Rows(0)("HospitalAddress1"), String)
@@ -128,12 +119,8 @@ Partial Class IndentPrint
     Private Sub LoadStockAdj(ByVal st_slno As String)
         Dim IndentBLL As New Cylaza.Mediware.CAS.Domain.IndentBLL
         Dim _IndentStockAdjHistoryReturnDto As DataTable = New DataTable
-        Dim _dt4 As DataTable = New DataTable
-        Dim SerInv As String = ""
         Dim tem As String = ""
         Dim str As New StringBuilder()
-
-        Dim k As Int32
 
         Dim sr As StreamReader
 
@@ -156,14 +143,8 @@ Partial Class IndentPrint
             sr.Close()
             GenFn.HospitalInformation(tem, "")
             tem = tem.Replace("[ReportHead]", "STOCK ADJUSTMENT")
-            SerInv = Request("Code").ToString()
             _IndentStockAdjHistoryReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetStockAdjHistoryDetail(st_slno)
             If _IndentStockAdjHistoryReturnDto.Rows.Count > 0 Then
-                Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
-
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentStockAdjHistoryReturnDto.Rows(0)("std_date")) = False Then
                     tem = tem.Replace("[Date]", _IndentStockAdjHistoryReturnDto.Rows(0)("std_date"))
                 Else
@@ -274,8 +255,6 @@ Partial Class IndentPrint
     Private Sub LoadDeptIssue(ByVal slno As String)
         Dim IndentBLL As New Cylaza.Mediware.CAS.Domain.IndentBLL
         Dim _IndentDeptWiseIssueReturnDto As DataTable = New DataTable
-        Dim _dt4 As DataTable = New DataTable
-        Dim SerInv As String = ""
         Dim tem As String = ""
         Dim str As New StringBuilder()
         Dim cnt1 As Integer = 0
@@ -291,7 +270,6 @@ Partial Class IndentPrint
             sr.Close()
             Me.HospitalInformationIncReport(tem)
             tem = tem.Replace("[ReportHead]", "Department Issue")
-            SerInv = Request("Code").ToString()
             _IndentDeptWiseIssueReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetDeptWiseIssueItemDetails(slno)
             If _IndentDeptWiseIssueReturnDto.Rows.Count = 0 Then
                 tem = "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
@@ -299,10 +277,7 @@ Partial Class IndentPrint
                 Exit Sub
             Else
                 Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
 
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentDeptWiseIssueReturnDto.Rows(0)("im_no")) = False Then
                     tem = tem.Replace("[DocNo]", _IndentDeptWiseIssueReturnDto.Rows(0)("im_no"))
                 Else
@@ -390,12 +365,8 @@ Partial Class IndentPrint
     Private Sub LoadDamageMedicine(ByVal slno As String)
         Dim IndentBLL As New Cylaza.Mediware.CAS.Domain.IndentBLL
         Dim _IndentDamageEntryReturnDto As DataTable = New DataTable
-        Dim _dt4 As DataTable = New DataTable
-        Dim SerInv As String = ""
         Dim tem As String = ""
         Dim str As New StringBuilder()
-
-        Dim k As Int32
 
         Dim sr As StreamReader
 
@@ -418,14 +389,8 @@ Partial Class IndentPrint
             sr.Close()
             GenFn.HospitalInformation(tem, "")
             tem = tem.Replace("[ReportHead]", "DAMAGE ENTRY")
-            SerInv = Request("Code").ToString()
             _IndentDamageEntryReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetDamageItemItemDetails(slno)
             If _IndentDamageEntryReturnDto.Rows.Count > 0 Then
-                Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
-
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentDamageEntryReturnDto.Rows(0)("dm_no")) = False Then
                     tem = tem.Replace("[ReqNo]", _IndentDamageEntryReturnDto.Rows(0)("dm_no"))
                 Else
@@ -547,8 +512,6 @@ Partial Class IndentPrint
         Dim tem As String = ""
         Dim str As New StringBuilder()
 
-        Dim k As Int32
-
         Dim sr As StreamReader
 
         Dim PrintTable As PrintTable
@@ -573,11 +536,6 @@ Partial Class IndentPrint
             StoreReturnDto.StoreRetSmcSlno = SerInv
             _IndentStoreReturnListDto = IndentBLL.GetStoreReturnList(StoreReturnDto, False)
             If _IndentStoreReturnListDto.Rows.Count > 0 Then
-                Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
-
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentStoreReturnListDto.Rows(0)("SrNo")) = False Then
                     tem = tem.Replace("[ReqNo]", _IndentStoreReturnListDto.Rows(0)("SrNo"))
                 Else
@@ -693,17 +651,12 @@ Partial Class IndentPrint
     End Sub
 
     Private Sub LoadstockConusmp(ByVal slno As String, ByVal typeval As String)
-        Dim StoreReturnDto As StoreNewReturnDto
         Dim IndentBLL As IndentBLL
-        StoreReturnDto = New StoreNewReturnDto
         IndentBLL = New IndentBLL
         Dim _IndentStoreconsumplistDto As DataTable = New DataTable
         Dim _dt4 As DataTable = New DataTable
-        Dim SerInv As String = ""
         Dim tem As String = ""
         Dim str As New StringBuilder()
-
-        Dim k As Int32
 
         Dim sr As StreamReader
 
@@ -735,8 +688,6 @@ Partial Class IndentPrint
                 tem = tem.Replace("[ReportHead]", "STOCK CONSUMPTION")
             End If
 
-            SerInv = Request("Code").ToString()
-            StoreReturnDto.StoreRetSmcSlno = SerInv
             _IndentStoreconsumplistDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetHistoryDetails(slno)
 
             If (typeval = "P") Then
@@ -744,11 +695,6 @@ Partial Class IndentPrint
             End If
 
             If _IndentStoreconsumplistDto.Rows.Count > 0 Then
-                Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
-
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentStoreconsumplistDto.Rows(0)("dec_no")) = False Then
                     tem = tem.Replace("[ReqNo]", _IndentStoreconsumplistDto.Rows(0)("dec_no"))
                 Else
@@ -886,8 +832,6 @@ Partial Class IndentPrint
         Dim tem As String = ""
         Dim str As New StringBuilder()
 
-        Dim k As Int32
-
         Dim sr As StreamReader
 
         Dim PrintTable As PrintTable
@@ -921,11 +865,6 @@ Partial Class IndentPrint
             StoreReqDto.StoreRqtTo = type
             _IndentStoreRequestlistDto = IndentBLL.GetStoreRequestsList(StoreReqDto, False)
             If _IndentStoreRequestlistDto.Rows.Count > 0 Then
-                Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
-
-                Dim Remarks As String = ""
                 If IsDBNull(_IndentStoreRequestlistDto.Rows(0)("SrNo")) = False Then
                     tem = tem.Replace("[ReqNo]", _IndentStoreRequestlistDto.Rows(0)("SrNo"))
                 Else
@@ -1082,27 +1021,16 @@ Partial Class IndentPrint
 
     Private Sub LoadStockReport(ByVal Code As String, ByVal All As String, ByVal Rights As String)
         Dim IndentBLL As New Cylaza.Mediware.CAS.Domain.IndentBLL
-        Dim _IndentReportdt As DataTable = New DataTable
-        Dim _dt4 As DataTable = New DataTable
         Dim ItemAlias As String = ""
         Dim SerInv As String
         Dim tem As String = ""
-        Dim str As New StringBuilder()
-
-        Dim k As Int32
 
         Dim sr As StreamReader
 
-        Dim PrintTable As PrintTable
-        Dim PrintTableList As PrintTableList
         Dim GenFn As GenFunction
-        Dim cnt1 As Integer = 0
         Dim cntrow As Integer = 0
 
-        str.Append("")
         GenFn = New GenFunction()
-        PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
         Try
             Dim _ReportFolder = Me.Server.MapPath("~") + "\Indent\html\"
             Dim fi As FileInfo = New FileInfo(_ReportFolder + "Report.html")
@@ -1136,8 +1064,6 @@ Partial Class IndentPrint
 
             If _IndentStockReturnDto.Rows.Count > 0 Then
                 Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
                 Dim Stock As String = ""
                 Stock = "<table id='tblproList' cellpadding='3' cellspacing='0' border='0' width='100%' style='border-bottom:1px solid gray;width:100%;background-color:white;margin-top: 5px !important;'>"
                 Stock = Stock + "<thead><tr style='border-bottom:1px solid gray;background-color:white;'>"
@@ -1213,8 +1139,6 @@ Partial Class IndentPrint
                     cntrow = cntrow + 1
                 Next
                 Stock = Stock + "</tbody></table>"
-                PrintTableList = GenFn.GetPrintTable(tem)
-                PrintTable = PrintTableList.GetPrintTable("[Report]")
                 tem = tem.Replace("[Report]", Stock)
                 tem = tem.Replace("[Username]", Session("UserName").ToString)
                 tem = tem.Replace("[Datetime]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt"))
@@ -1254,19 +1178,11 @@ Partial Class IndentPrint
         Dim IndentBLL As New Cylaza.Mediware.CAS.Domain.IndentBLL
         Dim _IndentReportdt As DataTable = New DataTable
         Dim _IndentReportdt1 As DataTable = New DataTable
-        Dim _dt4 As DataTable = New DataTable
         Dim tem As String = ""
-        Dim str As New StringBuilder()
-        Dim farray As New DataTable
-        Dim finalArray As New DataTable
-        Dim k As Int32
-
         Dim sr As StreamReader
 
         Dim GenFn As GenFunction
-        Dim cnt1 As Integer = 0
 
-        str.Append("")
         GenFn = New GenFunction()
         Try
 
@@ -1306,8 +1222,6 @@ Partial Class IndentPrint
 
             If _IndentReportdt1.Rows.Count > 0 Then
                 Dim k3 As Integer = 0
-                Dim appsetngs As AppSettings
-                appsetngs = New AppSettings
                 Dim Stock As New StringBuilder()
                 Stock.AppendLine("<table  cellpadding='3' cellspacing='1' border='0' width='100%' style='margin-bottom: 25px;margin-top: 20px; line-height: 25px;font-size: 16px'>")
                 Stock.AppendLine("<tr bgcolor='#e3e2e2'>")
@@ -1383,8 +1297,6 @@ Partial Class IndentPrint
     Private Sub IT_GetTransaction(ByVal OuCode As String, ByVal ActualRateParam As String, ByVal Type As String, ByVal FDate As String, ByVal TDate As String, ByVal ItCode As String, ByVal ItAlias As String, ByVal ItDesc As String)
         Dim tem As String = ""
         Dim GenFn As New GenFunction()
-        Dim PrintTableList As PrintTableList = New PrintTableList()
-        Dim PrintTable As PrintTable = New PrintTable()
 
         Dim _ReportFolder = Me.Server.MapPath("~") + "\Indent\html\"
         Dim fi As FileInfo = New FileInfo(_ReportFolder + "Report.html")
@@ -1394,7 +1306,6 @@ Partial Class IndentPrint
         GenFn.HospitalInformation(tem, "")
 
         Dim str As StringBuilder
-        Dim strBody As StringBuilder
 
         Dim TransactionDate As Date
         If Not GenFn.ConvertToDate(FDate, TransactionDate, "dd/MM/yyyy") Then
@@ -1412,7 +1323,6 @@ Partial Class IndentPrint
         tem = tem.Replace("[ReportHead]", "INDENT TRANSACTION FROM " + Format(TransactionDate, "dd/MM/yyyy") + " TO " + Format(TransactionTDate, "dd/MM/yyyy") + "")
 
         str = New StringBuilder()
-        strBody = New StringBuilder()
 
         Dim arrData As DataTable
         arrData = New DataTable
@@ -1500,8 +1410,6 @@ Partial Class IndentPrint
 
             str.AppendLine("</table>")
 
-            PrintTableList = GenFn.GetPrintTable(tem)
-            PrintTable = PrintTableList.GetPrintTable("[Report]")
             tem = tem.Replace("[Report]", str.ToString())
             tem = tem.Replace("[Username]", Session("UserName").ToString)
             tem = tem.Replace("[Datetime]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt"))

@@ -27,8 +27,4 @@ Namespace Cylaza.Mediware.CAS.Core
             Return Find(Function(t) t.Name = Name)
         End Function
     End Class
-
-    ''' <summary>Application settings of a print; the prints only construct it.</summary>
-    Public Class AppSettings
-    End Class
 End Namespace

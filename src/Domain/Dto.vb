@@ -15,14 +15,4 @@ Namespace Cylaza.Mediware.CAS.Domain
         Public StoreRetSmcSlno As String = ""
         Public StoreRetSlno As String = ""
     End Class
-
-    ''' <summary>Out-patient consultation and patient objects; the print page only constructs them.</summary>
-    Public Class OpConsultDto
-    End Class
-
-    Public Class OpConsultBLL
-    End Class
-
-    Public Class PatientBLL
-    End Class
 End Namespace
