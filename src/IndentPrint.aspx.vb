@@ -143,7 +143,7 @@ Partial Class IndentPrint
             sr.Close()
             GenFn.HospitalInformation(tem, "")
             tem = tem.Replace("[ReportHead]", "STOCK ADJUSTMENT")
-            _IndentStockAdjHistoryReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetStockAdjHistoryDetail(st_slno)
+            _IndentStockAdjHistoryReturnDto = IndentBLL.GetStockAdjHistoryDetail(st_slno)
             If _IndentStockAdjHistoryReturnDto.Rows.Count > 0 Then
                 If IsDBNull(_IndentStockAdjHistoryReturnDto.Rows(0)("std_date")) = False Then
                     tem = tem.Replace("[Date]", _IndentStockAdjHistoryReturnDto.Rows(0)("std_date"))
@@ -164,7 +164,7 @@ Partial Class IndentPrint
 
                 If Len(Session("HoCode").ToString.Trim) > 0 Then
                     Dim HoList As DataTable
-                    HoList = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetMultiHospitalList("", "", "")
+                    HoList = IndentBLL.GetMultiHospitalList("", "", "")
                     Dim HoName = HoList.Select("MH_CODE='" & Session("HoCode") & "'")(0).Item("MHC_DESC")
                     Session("HoName") = HoName
                 End If
@@ -270,10 +270,10 @@ Partial Class IndentPrint
             sr.Close()
             Me.HospitalInformationIncReport(tem)
             tem = tem.Replace("[ReportHead]", "Department Issue")
-            _IndentDeptWiseIssueReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetDeptWiseIssueItemDetails(slno)
+            _IndentDeptWiseIssueReturnDto = IndentBLL.GetDeptWiseIssueItemDetails(slno)
             If _IndentDeptWiseIssueReturnDto.Rows.Count = 0 Then
                 tem = "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
-                PrintAreaDiv.InnerHtml = tem.ToString()
+                PrintAreaDiv.InnerHtml = tem
                 Exit Sub
             Else
                 Dim k3 As Integer = 0
@@ -354,7 +354,7 @@ Partial Class IndentPrint
                 Next
 
                 tem = tem.Replace("[Report]", str.ToString())
-                PrintAreaDiv.InnerHtml = tem.ToString()
+                PrintAreaDiv.InnerHtml = tem
             End If
         Catch ex As Exception
             Dim GenFn As New GenFunction
@@ -389,7 +389,7 @@ Partial Class IndentPrint
             sr.Close()
             GenFn.HospitalInformation(tem, "")
             tem = tem.Replace("[ReportHead]", "DAMAGE ENTRY")
-            _IndentDamageEntryReturnDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetDamageItemItemDetails(slno)
+            _IndentDamageEntryReturnDto = IndentBLL.GetDamageItemItemDetails(slno)
             If _IndentDamageEntryReturnDto.Rows.Count > 0 Then
                 If IsDBNull(_IndentDamageEntryReturnDto.Rows(0)("dm_no")) = False Then
                     tem = tem.Replace("[ReqNo]", _IndentDamageEntryReturnDto.Rows(0)("dm_no"))
@@ -399,9 +399,8 @@ Partial Class IndentPrint
                 Dim dDate As DateTime
 
                 If IsDBNull(_IndentDamageEntryReturnDto.Rows(0)("dmd_date")) = False Then
-                    Dim gn As GenFunction = New GenFunction
-                    gn.ConvertToDate(_IndentDamageEntryReturnDto.Rows(0)("dmd_date"), dDate, "dd/MM/yyyy")
-                    tem = tem.Replace("[ReqDate]", New GenFunction().GetDateString(dDate, "dd/MM/yyyy "))
+                    GenFn.ConvertToDate(_IndentDamageEntryReturnDto.Rows(0)("dmd_date"), dDate, "dd/MM/yyyy")
+                    tem = tem.Replace("[ReqDate]", GenFn.GetDateString(dDate, "dd/MM/yyyy "))
                 Else
                     tem = tem.Replace("[ReqDate]", "")
                 End If
@@ -413,7 +412,7 @@ Partial Class IndentPrint
                 End If
                 If Len(Session("HoCode").ToString.Trim) > 0 Then
                     Dim HoList As DataTable
-                    HoList = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetMultiHospitalList("", "", "")
+                    HoList = IndentBLL.GetMultiHospitalList("", "", "")
                     Dim HoName = HoList.Select("MH_CODE='" & Session("HoCode") & "'")(0).Item("MHC_DESC")
                     tempFromOutlet = HoName
                 End If
@@ -542,7 +541,7 @@ Partial Class IndentPrint
                     tem = tem.Replace("[ReqNo]", "")
                 End If
                 If IsDBNull(_IndentStoreReturnListDto.Rows(0)("ReqDate")) = False Then
-                    tem = tem.Replace("[ReqDate]", New GenFunction().GetDateString(CDate(_IndentStoreReturnListDto.Rows(0)("ReqDate")), "dd/MM/yyyy hh:mm:ss tt"))
+                    tem = tem.Replace("[ReqDate]", GenFn.GetDateString(CDate(_IndentStoreReturnListDto.Rows(0)("ReqDate")), "dd/MM/yyyy hh:mm:ss tt"))
                 Else
                     tem = tem.Replace("[ReqDate]", "")
                 End If
@@ -688,10 +687,10 @@ Partial Class IndentPrint
                 tem = tem.Replace("[ReportHead]", "STOCK CONSUMPTION")
             End If
 
-            _IndentStoreconsumplistDto = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetHistoryDetails(slno)
+            _IndentStoreconsumplistDto = IndentBLL.GetHistoryDetails(slno)
 
             If (typeval = "P") Then
-                _dt4 = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetConsumpMastDetails(slno)
+                _dt4 = IndentBLL.GetConsumpMastDetails(slno)
             End If
 
             If _IndentStoreconsumplistDto.Rows.Count > 0 Then
@@ -816,8 +815,7 @@ Partial Class IndentPrint
                 DivNoContent.Visible = True
             End If
         Catch ex As Exception
-            Dim GenFn1 As New GenFunction
-            GenFn1.AddToLogFile("Method : " + MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
+            GenFn.AddToLogFile("Method : " + MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
     End Sub
 
@@ -1047,7 +1045,7 @@ Partial Class IndentPrint
             End If
             Dim lines = System.IO.File.ReadAllLines(reportPath)
             Dim myval As String = lines(0)
-            Dim _hospitalData = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetHospitalSettings()
+            Dim _hospitalData = IndentBLL.GetHospitalSettings()
             Dim hosdec As Integer = _hospitalData.HospitalDecimal
             If (hosdec = 0) Then
                 hosdec = 2
@@ -1060,7 +1058,7 @@ Partial Class IndentPrint
                     All = 0
                 End If
             End If
-            Dim _IndentStockReturnDto As DataTable = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetStockItem(ItemAlias, All)
+            Dim _IndentStockReturnDto As DataTable = IndentBLL.GetStockItem(ItemAlias, All)
 
             If _IndentStockReturnDto.Rows.Count > 0 Then
                 Dim k3 As Integer = 0
@@ -1195,7 +1193,7 @@ Partial Class IndentPrint
 
             tem = tem.Replace("[ReportHead]", "Online Item Stock ")
 
-            Dim _hospitalData = New Cylaza.Mediware.CAS.Domain.IndentBLL().GetHospitalSettings()
+            Dim _hospitalData = IndentBLL.GetHospitalSettings()
             Dim hosdec As Integer = _hospitalData.HospitalDecimal
             If (hosdec = 0) Then
                 hosdec = 2
@@ -1204,7 +1202,7 @@ Partial Class IndentPrint
                 OuCode = ""
             End If
 
-            _IndentReportdt = New Cylaza.Mediware.CAS.Domain.IndentBLL().AllItemStockList(OuCode, item, itemAlias, Catcode, IIf(mode.Trim = "K", "Z", mode))
+            _IndentReportdt = IndentBLL.AllItemStockList(OuCode, item, itemAlias, Catcode, IIf(mode.Trim = "K", "Z", mode))
 
             If Not IsNothing(_IndentReportdt) AndAlso _IndentReportdt.Rows.Count > 0 Then
                 _IndentReportdt1 = _IndentReportdt
@@ -1217,7 +1215,7 @@ Partial Class IndentPrint
                 End If
             Else
                 tem = "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
-                PrintAreaDiv.InnerHtml = tem.ToString()
+                PrintAreaDiv.InnerHtml = tem
             End If
 
             If _IndentReportdt1.Rows.Count > 0 Then
@@ -1271,11 +1269,11 @@ Partial Class IndentPrint
                 Next
                 Stock.AppendLine("</table>")
                 tem = tem.Replace("[Report]", Stock.ToString())
-                PrintAreaDiv.InnerHtml = tem.ToString()
+                PrintAreaDiv.InnerHtml = tem
                 Exit Sub
             Else
                 tem = "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
-                PrintAreaDiv.InnerHtml = tem.ToString()
+                PrintAreaDiv.InnerHtml = tem
                 Exit Sub
             End If
 
