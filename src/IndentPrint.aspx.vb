@@ -84,7 +84,7 @@ Partial Class IndentPrint
                     End If
                 Case "StockConsump"
                     If Request("Code").ToString.Length > 0 Then
-                        LoadstockConusmp(Request("Code").ToString(), Request("typeval").ToString())
+                        LoadStockConsump(Request("Code").ToString(), Request("typeval").ToString())
                     End If
                 Case "DamageMedicine"
                     If Request("Code").ToString.Length > 0 Then
@@ -649,7 +649,7 @@ Partial Class IndentPrint
         End Try
     End Sub
 
-    Private Sub LoadstockConusmp(ByVal slno As String, ByVal typeval As String)
+    Private Sub LoadStockConsump(ByVal slno As String, ByVal typeval As String)
         Dim IndentBLL As IndentBLL
         IndentBLL = New IndentBLL
         Dim _IndentStoreconsumplistDto As DataTable = New DataTable
@@ -699,10 +699,10 @@ Partial Class IndentPrint
                 Else
                     tem = tem.Replace("[ReqNo]", "")
                 End If
-                Dim [cdate] As String = _IndentStoreconsumplistDto.Rows(0)("ded_date").ToString()
+                Dim ConsumpDate As String = _IndentStoreconsumplistDto.Rows(0)("ded_date").ToString()
                 If IsDBNull(_IndentStoreconsumplistDto.Rows(0)("ded_date")) = False Then
                     Dim FDate As Date
-                    GenFn.ConvertToDate([cdate], FDate, "dd/MM/yyyy")
+                    GenFn.ConvertToDate(ConsumpDate, FDate, "dd/MM/yyyy")
                     tem = tem.Replace("[ReqDate]", GenFn.GetDateString(FDate, "dd/MM/yyyy"))
                 Else
                     tem = tem.Replace("[ReqDate]", "")
@@ -798,7 +798,7 @@ Partial Class IndentPrint
                 If objgenpdf.ErrorString.Length > 0 Then
                     If objgenpdf.DebugMode = True Then
                         Dim fs As FileStream = Nothing
-                        Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadstockConusmp_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
+                        Dim fpath As String = Me.Server.MapPath("../Errorlog/") + "LoadStockConsump_" & DateTime.Now.ToString("dd-MM-yyyy hh-mm-ss") & ".html"
                         If Not File.Exists(fpath) Then
                             fs = File.Create(fpath)
                         Else
