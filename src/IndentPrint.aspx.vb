@@ -176,8 +176,6 @@ Partial Class IndentPrint
 
                 PrintTableList = GenFn.GetPrintTable(tem)
                 PrintTable = PrintTableList.GetPrintTable("[item List]")
-                Dim _hospitalData = IndentBLL.GetHospitalSettings()
-                Dim hosdec As Integer = _hospitalData.HospitalDecimal
 
                 str.AppendLine("<table id='tblproList'  cellspacing='0' cellpadding='2' style='" + PrintTable.TableStyle + "'>")
                 str.AppendLine("<thead>")
@@ -572,8 +570,6 @@ Partial Class IndentPrint
                 PrintTable = PrintTableList.GetPrintTable("[item List]")
                 StoreReturnDto.StoreRetSlno = SerInv
                 _IndentStoreReturnListDto = IndentBLL.GetReturnItemList(StoreReturnDto)
-                Dim _hospitalData = IndentBLL.GetHospitalSettings()
-                Dim hosdec As Integer = _hospitalData.HospitalDecimal
 
                 str.AppendLine("<table id='tblproList'  cellspacing='0' cellpadding='2' style='" + PrintTable.TableStyle + "'>")
                 str.AppendLine("<thead>")
@@ -925,8 +921,6 @@ Partial Class IndentPrint
 
                 PrintTableList = GenFn.GetPrintTable(tem)
                 PrintTable = PrintTableList.GetPrintTable("[item List]")
-                Dim _hospitalData = IndentBLL.GetHospitalSettings()
-                Dim hosdec As Integer = _hospitalData.HospitalDecimal
                 StoreReqDto.StoreReqSlno = SerInv
                 _IndentStoreRequestlistDto = IndentBLL.GetRequestedItemList(StoreReqDto)
 
@@ -1193,11 +1187,6 @@ Partial Class IndentPrint
 
             tem = tem.Replace("[ReportHead]", "Online Item Stock ")
 
-            Dim _hospitalData = IndentBLL.GetHospitalSettings()
-            Dim hosdec As Integer = _hospitalData.HospitalDecimal
-            If (hosdec = 0) Then
-                hosdec = 2
-            End If
             If OuCode = "--All--" Then
                 OuCode = ""
             End If
