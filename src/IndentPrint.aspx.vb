@@ -129,8 +129,6 @@ Partial Class IndentPrint
         Dim GenFn As GenFunction
         Dim cnt1 As Integer = 0
 
-        PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
         GenFn = New GenFunction()
 
         str.Append("")
@@ -373,8 +371,6 @@ Partial Class IndentPrint
         Dim GenFn As GenFunction
         Dim cnt1 As Integer = 0
 
-        PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
         GenFn = New GenFunction()
         Dim tempFromOutlet As String = ""
         str.Append("")
@@ -516,8 +512,6 @@ Partial Class IndentPrint
         Dim GenFn As GenFunction
         Dim cnt1 As Integer = 0
 
-        PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
         GenFn = New GenFunction()
         str.Append("")
         Try
@@ -662,8 +656,6 @@ Partial Class IndentPrint
 
         GenFn = New GenFunction()
         str.Append("")
-        PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
         Try
             If (typeval = "P") Then
                 spTitle.InnerText = "Patient Wise Consumption"
@@ -829,8 +821,7 @@ Partial Class IndentPrint
         Dim sr As StreamReader
 
         Dim PrintTable As PrintTable
-        Dim PrintTableList As PrintTableList = New PrintTableList()
-        PrintTable = New PrintTable()
+        Dim PrintTableList As PrintTableList
 
         Dim PrintFileName As String
         Dim cntno As Integer = 0
@@ -1312,7 +1303,6 @@ Partial Class IndentPrint
         str = New StringBuilder()
 
         Dim arrData As DataTable
-        arrData = New DataTable
         Dim cntro As Integer
         Dim cnttr As Integer
         Dim strsearch As String = ""
@@ -1332,7 +1322,6 @@ Partial Class IndentPrint
         Dim dtTranList As DataTable
 
         If arrData.Rows.Count > 0 Then
-            dtTranList = New DataTable
             dtTranList = arrData.DefaultView.ToTable(True, "OUC_DESC")
             Dim oucblnk As Boolean = False
             Dim transblnk As Boolean = False
