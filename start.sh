@@ -42,5 +42,5 @@ CONF
 MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:$root/ /socket=tcp:127.0.0.1:$((port + 1)) > $run/fastcgi.log 2>&1 &
 echo $! > $run/fastcgi.pid
 nginx -c $run/nginx.conf
-until curl -s -o /dev/null http://127.0.0.1:$port/Login.aspx; do sleep 1; done
+until curl -sf -o /dev/null http://127.0.0.1:$port/Indent/IndentPrint.aspx; do sleep 1; done
 echo "The site is at http://127.0.0.1:$port/Indent/IndentPrint.aspx"
